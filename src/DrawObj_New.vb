@@ -390,7 +390,7 @@ Public Class DrawObj_New
         Dim camera_point As Point3D = New Point3D(MainW.カメラ位置(0), MainW.カメラ位置(1), MainW.カメラ位置(2))
         Dim sumX = 0.0, sumY = 0.0, sumZ = 0.0
         Dim cnt = 0
-        For Each point In 辺要素＿多角形
+        For Each point As Point3D In 辺要素＿多角形
             sumX += point.X
             sumY += point.Y
             sumZ += point.Z

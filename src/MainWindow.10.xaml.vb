@@ -243,6 +243,53 @@ Partial Public Class MainWindow
             element.VerticalAlignment = VerticalAlignment.Top
             grid1.Children.Add(element)
         Next
+
+        Me.Width = 1400 : Me.Height = 800
+        Me.MinWidth = 1000 : Me.MinHeight = 600
+
+        'キャンバスは下揃え、右側は一覧用に空ける
+        canvas1.VerticalAlignment = VerticalAlignment.Bottom
+        canvas1.Margin = New Thickness(0, 0, 260, 0)
+
+        'スライダーは下揃えで横に伸ばす(位置は隠しモード処理とMainWindow_SizeChanged)
+        For Each sl As Slider In New Slider() {slider_CamX, slider_zoom, slider_揺さぶり回転, slider_X変更, slider_Y変更, slider_Z変更}
+            sl.HorizontalAlignment = HorizontalAlignment.Stretch
+            sl.VerticalAlignment = VerticalAlignment.Bottom
+            sl.Height = 20
+            sl.Minimum = -180 : sl.Maximum = 180
+        Next
+        slider_zoom.Minimum = 0 : slider_zoom.Maximum = 20
+        For Each lb As Label In New Label() {LB_視点Y回転, LB_ズーム, LB_揺さぶり回転, LB_X変更, LB_Y変更, LB_Z変更}
+            lb.VerticalAlignment = VerticalAlignment.Bottom
+            lb.Width = 130 : lb.Height = 20
+            lb.Padding = New Thickness(2, 0, 2, 0)
+        Next
+        slider_X変更.Margin = New Thickness(0, 0, 0, 47) : LB_X変更.Margin = slider_X変更.Margin
+        slider_Y変更.Margin = New Thickness(0, 0, 0, 26) : LB_Y変更.Margin = slider_Y変更.Margin
+        slider_Z変更.Margin = New Thickness(0, 0, 0, 5) : LB_Z変更.Margin = slider_Z変更.Margin
+        slider_CamY.Orientation = Orientation.Vertical
+        slider_CamY.VerticalAlignment = VerticalAlignment.Bottom
+        slider_CamY.Width = 25
+        slider_CamY.Minimum = -180 : slider_CamY.Maximum = 180
+
+        '右側の一覧
+        For Each el As FrameworkElement In New FrameworkElement() {TextBlock_掴み距離, TextBlock_ベジエ, ListBox1, LB_url}
+            el.HorizontalAlignment = HorizontalAlignment.Right
+            el.Width = 240
+        Next
+        TextBlock_掴み距離.Text = "掴み距離" : TextBlock_掴み距離.Margin = New Thickness(0, 150, 10, 0)
+        TextBlock_ベジエ.Text = "ベジエ精度" : TextBlock_ベジエ.Margin = New Thickness(0, 185, 10, 0)
+        ListBox1.Height = 300 : ListBox1.Margin = New Thickness(0, 220, 10, 0)
+        LB_url.Height = 25 : LB_url.Margin = New Thickness(0, 525, 10, 0)
+        For Each bt As Button In New Button() {ButtonLBClear, Button終了}
+            bt.HorizontalAlignment = HorizontalAlignment.Right
+            bt.VerticalAlignment = VerticalAlignment.Bottom
+            bt.Width = 設定.コマンドボタンサイズ : bt.Height = 設定.コマンドボタンサイズ
+        Next
+        ButtonLBClear.Margin = New Thickness(0, 0, 70, 10)
+        Button終了.Margin = New Thickness(0, 0, 10, 10)
+        label2.Margin = New Thickness(10, 145, 0, 0)
+        Label_pointIx.Margin = New Thickness(10, 175, 0, 0)
     End Sub
 
     Private Async Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
@@ -279,7 +326,7 @@ Partial Public Class MainWindow
 
         ' The bitmap is sized from canvas1.ActualWidth and canvas1.Height as they stand after
         ' Change_Canvas1_Height.
-        WriteableBitmap_user = BitmapFactory.New(CInt(canvas1.ActualWidth), CInt(canvas1.Height))
+        WriteableBitmap_user = BitmapFactory.[New](CInt(canvas1.ActualWidth), CInt(canvas1.Height))
 
         Me.ListBox1.Items.Add("イラスト作成支援ソフト　ぷりスカ")
         Me.ListBox1.Items.Add(constProgramVersion)
@@ -295,6 +342,7 @@ Partial Public Class MainWindow
         Dim _MenuItem2 As MenuItem = New MenuItem() With {.Header = "マーク解除"}
         menuListBox_line.Items.Add(_MenuItem1)
         menuListBox_line.Items.Add(_MenuItem2)
+        canvas1.ContextMenu = menuListBox_line
         AddHandler _MenuItem1.Click, AddressOf context_線マーキングON
         AddHandler _MenuItem2.Click, AddressOf context_線マーキングOFF
         AddHandler menuListBox_line.IsVisibleChanged, AddressOf 線コンテキストメニューOpen

@@ -31,6 +31,7 @@ Partial Public Class MainWindow
     Public Enum Enumプログラム動作モード
         _Default
         背景画像操作
+        迷路動画作成
     End Enum
 
 
@@ -54,14 +55,15 @@ Partial Public Class MainWindow
 
         Dim mo As Single() = カメラ位置
 
-        Dim v1 As Vector3
+        Dim v1 As System.Drawing.Point
         Dim r As New Object
 
         Dim Count11 As Integer     ' ハンドルポイントのインデックス
         Dim is転送中 As Boolean = False
         Parallel.ForEach(Of ハンドルポイントclass)(ハンドルポイント管理.ハンドルポイント, Sub(k)
                                                                                 SyncLock r
-                                                                                    v1 = k.point_2D
+                                                                                    v1 = GLuProject(k.point_3D)
+                                                                                    k.point_2D = New System.Drawing.Point(v1.X + pan2D.X, v1.Y + pan2D.Y)
                                                                                 End SyncLock
                                                                             End Sub)
 

@@ -22,12 +22,6 @@ Imports System.Windows.Media
 Partial Public Class MainWindow
     Inherits Window
 
-    Public Property 線2D_arr As List(Of 線2D_class)
-    ''' <summary>
-    ''' Shared, so one exclusion list serves every window instance.
-    ''' </summary>
-    Public Shared Property 除外多角形 As List(Of String)
-    Public Property WriteableBitmap_user As WriteableBitmap
 
     Private _sliderX_Value旧 As Single
     Public Property sliderX_Value旧 As Single
@@ -59,20 +53,18 @@ Partial Public Class MainWindow
         End Set
     End Property
 
-    Private Property _DispatcherTimer As System.Windows.Threading.DispatcherTimer
-    Public Property rand As Random
+    Private Property _DispatcherTimer As New System.Windows.Threading.DispatcherTimer
+    Public Property rand As New Random
     Public Property draw曲線2D_カーブ尖り強さ
-    Public Property Camera位置_初期値 As Single()
-    Public Property カメラ位置 As Single()
-    Public Property Camera_view方向 As Single()
-    Public Property 表示倍率 As Single
+    Public Property Camera位置_初期値 As Single() = {0.0F, 0.0F, 28.263F}
+    Public Property Camera_view方向 As Single() = {0.0F, 0.0F, 0.0F}
+    Public Property 表示倍率 As Single = 1
     Public Property ズーム時距離初期値 As Single
-    Public Property pan2D As System.Drawing.Point
 
 
-    Public Property 水平方向ベクトル As Media3D.Point3D
-    Public Property 垂直方向ベクトル As Media3D.Point3D
-    Public Property 線2D_WPFLine As List(Of System.Tuple(Of System.Windows.Shapes.Line, 線2D_class))
+    Public Property 水平方向ベクトル As Media3D.Point3D = New Media3D.Point3D(1, 0, 0)
+    Public Property 垂直方向ベクトル As Media3D.Point3D = New Media3D.Point3D(0, 1, 0)
+    Public Property 線2D_WPFLine As New List(Of System.Tuple(Of System.Windows.Shapes.Line, 線2D_class))
     Private Property プログラム__動作モード As Enumプログラム動作モード
     ''' <summary>
     ''' Every set refreshes the mode button borders, even when the value does not change.
@@ -88,8 +80,6 @@ Partial Public Class MainWindow
     End Property
 
     Private Property Disable_slider_zoom_ValueChanged As Boolean
-    Public Property mouse_isDrag As Boolean
-    Public Property mouse中ボタン_isDrag As Boolean
     Public Property mouse中ボタン_クリック位置 As System.Drawing.Point
     Private Property canvas1_mousePoint As System.Drawing.Point
     Private Property mouse_isDrag_mode As Integer
@@ -117,28 +107,28 @@ Partial Public Class MainWindow
     Private Property Drag開始時mouse座標 As System.Drawing.Point
     Private Property Drag開始時動作モード As Enumマウスカーソルモード
     Public Property myAdorner1 As myAdorner
-    Public Property 背景画像TB As 背景画像Toolbox
-    Public Property ハンドル表示サブツール画面 As ハンドル表示TB
-    Public Property 多角形解除画面 As 多角形削除TB
-    Public Property SVG設定画面 As SVG設定TB
+    Public Property 背景画像TB As New 背景画像Toolbox
+    Public Property ハンドル表示サブツール画面 As New ハンドル表示TB
+    Public Property 多角形解除画面 As New 多角形削除TB
+    Public Property SVG設定画面 As New SVG設定TB
     Public Property char選択画面 As char選択
     Public Property オプション画面 As options1
     Public Property char選択画面size As Tuple(Of Integer, Integer, Integer, Integer)
     Public Property オプション画面size As Tuple(Of Integer, Integer, Integer, Integer)
     Private Property 選択中path As 線2D_class
 
-    Public Property ブロックctrl_掴み距離 As ブロック選択コントロール
-    Public Property ブロックctrl_ベジエ精度 As ブロック選択コントロール
-    Public Property menuListBox_line As ContextMenu
+    Public Property ブロックctrl_掴み距離 As New ブロック選択コントロール(設定.ブロックctrl_掴み距離初期値, "掴み距離")
+    Public Property ブロックctrl_ベジエ精度 As New ブロック選択コントロール(設定.ブロックctrl_ベジエ精度初期値, "ベジエ精度")
+    Public Property menuListBox_line As New ContextMenu
 
-    Public Property menuListBox_polygon As ContextMenu
+    Public Property menuListBox_polygon As New ContextMenu
     Public Property 前po As System.Drawing.Point
     Public Property 右クリックされた線 As 線2D_class
     Public Property MouseEnter多角形 As String
 
     Public Property IsReadregが読み込まれた As Boolean
 
-    Public Property ボタン名List As List(Of String)
+    Public Property ボタン名List As New List(Of String)
     Public Property ボタンイベント登録回数 As Integer
 
     ''' <summary>
@@ -414,7 +404,7 @@ n3:
 
         ' The bitmap is recreated after the canvas size steps, so DrawObj draws into a bitmap of
         ' the new size.
-        WriteableBitmap_user = System.Windows.Media.Imaging.BitmapFactory.New(CInt(canvas1.ActualWidth), CInt(canvas1.Height))
+        WriteableBitmap_user = System.Windows.Media.Imaging.BitmapFactory.[New](CInt(canvas1.ActualWidth), CInt(canvas1.Height))
         Call DrawObj(0)
 
         Dim left1 As Integer

@@ -135,7 +135,7 @@ Partial Public Class MainWindow
 
     '#### モードボタン操作関連
     ' #### モードボタンナンバー
-    Private _モードボタン名List As List(Of String)
+    Private _モードボタン名List As New List(Of String)
     Public Property モードボタン名List() As List(Of String)
         Get
             Return _モードボタン名List

@@ -12,14 +12,6 @@ Imports System.Windows.Media.Animation
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Public 線2D_arr As List(Of 線2D_class)
-    Public Shared 除外多角形 As List(Of String)
-    Public constスタートアップファイル名 As String
-    Public roamingフォルダー名 As String
-    Public 新X軸方向 As Object
-    Public 新Y軸方向 As Object
-    Public 新Z軸方向 As Object
-    Public pan2D As Point
 
     Private Sub 軸描画a(軸名 As String, color As Color)
         Dim 長さ! = 100

@@ -18,6 +18,23 @@ Imports System.Windows.Media
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
+    Private Sub slider2_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double)) Handles slider_X変更.ValueChanged
+        Dim axis_X軸回転角度 As Single = slider_X変更.Value - sliderX_Value旧
+        モデルが編集されたか = True
+        GrobalProperties.Model_X軸回転角度 += axis_X軸回転角度
+        sliderX_Value旧 = slider_X変更.Value
+        新Y軸方向 = point3D回転3(新Y軸方向, 新X軸方向, axis_X軸回転角度)
+        新Z軸方向 = point3D回転3(新Z軸方向, 新X軸方向, axis_X軸回転角度)
+        Dim zure As Point3D
+        For Each item In ハンドルポイント管理.ハンドルポイント
+            zure = item.point_3D
+            zure = point3D回転3(zure, 新X軸方向, axis_X軸回転角度)
+            item.point_3D = zure
+        Next
+        円形ハンドルポイント管理.移動前座標Clear()
+        DrawObj(0)
+    End Sub
+
     Private Sub slider3_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double)) Handles slider_Y変更.ValueChanged
         ' Only the change since the last event is applied, so moving the slider from 30 to 45
         ' rotates by 15. The old value must be stored after the difference is taken.
@@ -101,7 +118,7 @@ Partial Public Class MainWindow
 
 
     Private Sub 移動対象点_マウス移動(ByVal ix As Integer, ByVal po As System.Drawing.Point)
-        Dim mv As Vector3D
+        Dim mv As Media3D.Vector3D
         Dim hixidx As ハンドルポイントclass
 
         Dim kaitenn_jikuXX As Integer
@@ -228,11 +245,11 @@ Partial Public Class MainWindow
             ハンドルポイント.point_3D = 垂直平面との交点
             Return 垂直平面との交点
         Else
-            Dim td As Vector3D
+            Dim td As Media3D.Vector3D
             Dim p As 円形ハンドルポイント管理_0
             p = 円形ハンドルポイント管理.円形ハンドルポイント_arr(系統)
             dist = p.中心からの距離初期値 * 2 * Math.PI / p.分割数
-            td = New Vector3D(垂直平面との交点.X - ハンドルポイント.ドラッグ前point_3D.X, 垂直平面との交点.Y - ハンドルポイント.ドラッグ前point_3D.Y, 垂直平面との交点.Z - ハンドルポイント.ドラッグ前point_3D.Z)
+            td = New Media3D.Vector3D(垂直平面との交点.X - ハンドルポイント.ドラッグ前point_3D.X, 垂直平面との交点.Y - ハンドルポイント.ドラッグ前point_3D.Y, 垂直平面との交点.Z - ハンドルポイント.ドラッグ前point_3D.Z)
             ' A ring handle moves only while it stays within one division arc of its drag start.
             ' Beyond that it keeps its last position, but the hit point is still returned.
             If td.Length < dist Then

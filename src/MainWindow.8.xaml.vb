@@ -56,11 +56,10 @@ Partial Public Class MainWindow
             Return
         End Try
 
-        '--- ハンドルポイントが選択されていればそれを削除する ---------
+        '--- 円形ハンドルポイントと中点は作り直すので削除する ---------
         For i As Integer = ハンドルポイント管理.ハンドルポイント.Count() - 1 To 0 Step -1
             Dim p = ハンドルポイント管理.ハンドルポイント(i)
-            If p.type = ハンドルポイント属性.カーソル Or p.type = ハンドルポイント属性.非表示 Then
-            Else
+            If p.type = ハンドルポイント属性.円形ハンドルポイント Or p.type = ハンドルポイント属性.中点 Then
                 ハンドルポイント管理.ハンドルポイント.RemoveAt(i)
             End If
         Next
@@ -304,7 +303,7 @@ Partial Public Class MainWindow
 
         Me.Cursor = Nothing
 
-        If mouse中ボタン_isDrag = True AndAlso プログラム動作モード = 動作モード.表示モード Then
+        If mouse中ボタン_isDrag = True AndAlso プログラム動作モード = Enumプログラム動作モード._Default Then
             IsSpaceKeyPushed = False
             mouse中ボタン_isDrag = False
             Dim 単位移動量 As Integer

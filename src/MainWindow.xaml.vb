@@ -41,7 +41,6 @@ Partial Public Class MainWindow
     Public Property 読み込まれたファイル名 As String = ""
     Public Property ロード後表示倍率 As Single = 1 'ロード後にnew座標を計算する用で、ロード時に初期化される
 
-    Public Property モデルが編集されたか As Boolean = False
 
     Private Property DropShadowEffect_user1 As New DropShadowEffect
 

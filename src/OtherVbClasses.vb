@@ -83,7 +83,7 @@ Public Class myAdorner
         ' Iterates from the end because RemoveAt shifts later children down, so a forward loop
         ' would skip the child after each removal.
         For i As Integer = GrobalProperties.MainW.canvas1.Children.Count - 1 To 0 Step -1
-            If GrobalProperties.MainW.canvas1.Children(i).name = "ado" Then
+            If CObj(GrobalProperties.MainW.canvas1.Children(i)).name = "ado" Then
                 GrobalProperties.MainW.canvas1.Children.RemoveAt(i)
             End If
         Next
@@ -141,10 +141,10 @@ Public Class myAdorner
 
 
                     '白で300%の円
-                    GrobalProperties.MainW.DrawCircle2D(CSng(点pos.X), CSng(GrobalProperties.MainW.canvas1.ActualHeight - 点pos.Y), 7, Media.Brushes.White, 2, 2, False, "")
+                    GrobalProperties.MainW.DrawCircle2D(CSng(点pos.X), CSng(GrobalProperties.MainW.canvas1.ActualHeight - 点pos.Y), 7, Media.Brushes.White, 2, 2, False, "ado")
 
                     '水色で100%の円
-                    GrobalProperties.MainW.DrawCircle2D(CSng(点pos.X), CSng(GrobalProperties.MainW.canvas1.ActualHeight - 点pos.Y), 4, Media.Brushes.LightSkyBlue, 2, 2, False, "")
+                    GrobalProperties.MainW.DrawCircle2D(CSng(点pos.X), CSng(GrobalProperties.MainW.canvas1.ActualHeight - 点pos.Y), 4, Media.Brushes.LightSkyBlue, 2, 2, False, "ado")
                 Next
             End If
         End If

@@ -3,8 +3,6 @@ Imports System.Windows.Media.Media3D
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Public Const const接近倍率変化度 As Single = 1.3F
-
     ''' <summary>
     ''' Five meridians of three points each, every one joined to both poles by two Bezier curves.
     ''' </summary>

@@ -36,9 +36,9 @@ Public Class 線2D_class
     Public Property ベジエ通過点3D As New List(Of System.Windows.Media.Media3D.Point3D)
     Public Property ベジエ構成区間表示 As New List(Of Boolean)
 
-    Public Property 始点2D As Drawing.Point
-    Public Property 制御点2D As Drawing.Point
-    Public Property 終点2D As Drawing.Point
+    Public Property 始点2D As System.Drawing.Point
+    Public Property 制御点2D As System.Drawing.Point
+    Public Property 終点2D As System.Drawing.Point
     Public Property 始点3D As Media3D.Point3D
     Public Property 制御点3D As Media3D.Point3D
     Public Property 終点3D As Media3D.Point3D
@@ -178,7 +178,7 @@ Public Class 線2D_class
         ' copied; the 3D samples and segment flags stay empty and need initialising before draw.
         Dim k As New 線2D_class(終点Index, 制御点Index, 起点Index, type1, type2)
         k.始点2D = ハンドルポイント管理.ハンドルポイント(起点Index).point_2D
-        If k.type1 = 線2DType1.Bezier Then
+        If k.type1 = 線2DType1.ベジエ Then
             k.制御点2D = ハンドルポイント管理.ハンドルポイント(制御点Index).point_2D
             k.制御点3D = ハンドルポイント管理.ハンドルポイント(制御点Index).point_3D
         End If
@@ -210,7 +210,7 @@ Public Class 線2D_class
         Dim ap As System.Drawing.Point = n(起点Index).point_2D
         Dim at As System.Drawing.Point = n(終点Index).point_2D
         Dim l2 As Shapes.Line
-        Dim p0, p1 As Drawing.Point
+        Dim p0, p1 As System.Drawing.Point
         Dim i As Integer
         ' The shared WPF line list is cleared on every call, so it holds only the lines from the
         ' last call.
@@ -234,7 +234,7 @@ Public Class 線2D_class
                 MainW.線2D_WPFLine.Add(Tuple.Create(l2, k1))
             End If
         Next
-        If Me.type1 = 線2DType1.Bezier Then
+        If Me.type1 = 線2DType1.ベジエ Then
             i = 制御点Index
             ap = n(制御点Index).point_2D
             MainW.DrawCircle2D(ap.X, ap.Y, 12, System.Windows.Media.Brushes.Brown, 3, 4, False, "M1")
@@ -267,7 +267,7 @@ Public Class 線2D_class
             ' The control-point marker is placed at the midpoint of the start and end 2D points,
             ' with a line to the control handle.
             Dim p As System.Drawing.Point = MainW.make2D中点(Me.始点2D, Me.終点2D)
-            If Me.type1 = 線2DType1.Bezier Then
+            If Me.type1 = 線2DType1.ベジエ Then
                 Dim h As ハンドルポイントclass = ハンドルポイント管理.ハンドルポイント(制御点Index)
                 If 円形ハンドルポイント管理.Is表示対象(h.系統) AndAlso 設定.ベジエ制御点表示ONOFF = True Then
                     MainW.Draw_point2D(p, Colors.IndianRed, 2)
@@ -282,7 +282,7 @@ Public Class 線2D_class
         ' When the start and end indices are equal, nothing is set: the indices stay 0 and the
         ' types keep their defaults.
         If i1 <> i3 Then
-            If _type1 = 線2DType1.Bezier Then
+            If _type1 = 線2DType1.ベジエ Then
                 ' This marks the shared handle point itself, not just this line.
                 n(i2).Is制御点 = True
             End If

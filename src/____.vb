@@ -4,6 +4,7 @@
 Public Enum 線2DType1
     ベジエ
     直線
+    四角形グループ化
 End Enum
 Public Enum 線2DType2
     通常
@@ -15,4 +16,7 @@ Public Enum ハンドルポイント属性
     非表示
     円形ハンドルポイント
     中点
+    座標ハンドル
+    カーソル
+    ObjHP
 End Enum

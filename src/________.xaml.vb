@@ -16,43 +16,13 @@ Imports System.Windows.Ink
 Partial Public Class MainWindow
     Inherits Window
 
-    Public Property 線2D_arr As List(Of 線2D_class)
-
-    Public Shared Property 除外多角形 As List(Of String)
-
-    Public Property モデル名 As String
-    Public Property モデルコメント As String
-    Public Property roamingフォルダー名 As String
-    Public Property 保存先フォルダー As String
-    Public Property 読み込まれたファイル名 As String
     Public Property モデルが編集されたか As Boolean       'モデルが編集されローアンドゥ以降情報になった。
 
-    Public Property カメラ位置 As Single()                  'Camera_Loacte マトリックスからも計算できる。
+    Public Property カメラ位置 As Single() = {0.0F, 0.0F, 28.263F}                  'Camera_Loacte マトリックスからも計算できる。
     Public Property pan2D As System.Drawing.Point      'ローアンドゥしない情報。後で安定値としてカメラ,ハンドルポイント等に追加す
-    Public Property プログラム動作モード As Enumプログラム動作モード
 
     Public Property mouse_isDrag As Boolean  'マウス左ボタンがキャンバス内でクリックされた
     Public Property mouse中ボタン_isDrag As Boolean  'マウスの中ボタンがキャンバス内でクリックされた
-    Private Property canvas1_mousePoint As System.Drawing.Point
-    Private Property mouse_isDrag_mode As Integer
-    Private Property ドラッグ開始時要素Index As Integer
-    Private Property cv1posx As Integer
-    Private Property cv1posy As Integer
-
-    Public Property Disable_Slider_Cam_ValuechangedAct As Boolean
-
-    Private Property 左右変動量 As Integer
-    Private Property 上下変動量 As Integer
-
-    Public Property IsOn_im1 As Boolean
-
-    Private Property IsOnCanvas1 As Boolean
-    Private Property IsSpaceKeyPushed As Boolean
-
-    Private Property Drag開始時mouse座標 As System.Drawing.Point
-    Private Property 選択中path As 線2D_class
-
-    Public Property 前po As System.Drawing.Point
 
     Friend WithEvents canvas1 As Canvas
     Friend WithEvents im1 As Image
@@ -179,7 +149,7 @@ Partial Public Class MainWindow
                         label2.Content &= str
                     End If
 
-                    Label_pointIx.Content = ハンドルポイント管理.index(wk).ToString
+                    Label_pointIx.Content = ハンドルポイント管理.get_index(wk).ToString
                 End If
             End If
         End If
@@ -205,8 +175,8 @@ Partial Public Class MainWindow
         Parallel.ForEach(DrawObj_New.mouseOver三角形,
            Sub(i)
                If ret Is Nothing Then
-                   If IsIn三角形(i.p0, i.p1, i.p2, po) Then
-                       ret = i.obj
+                   If DrawObj_New.IsPointInTriangle(po, i.構成三角形.Item1, i.構成三角形.Item2, i.構成三角形.Item3) Then
+                       ret = i.拡大前_線2D
                    End If
                End If
            End Sub)

@@ -73,7 +73,7 @@ Public Class char選択
         ' Awaiting resumes on the UI thread, so the sizes below are read about 10 ms after the
         ' event fires.
         Await Task.Run(Sub()
-                           Threading.Thread.Sleep(10)
+                           System.Threading.Thread.Sleep(10)
                        End Sub)
 
         listbox1.Width = Me.ActualWidth - 40

@@ -310,7 +310,7 @@ skip1:
         ' Control points of curved shared edges are collected before those edges leave 線2D_arr.
         For index = 0 To rlist.Count - 1
             x20 = MainW.線2D_arr(rlist(index))
-            If x20.type1 = 線2DType1.曲線 Then
+            If x20.type1 = 線2DType1.ベジエ Then
                 a9x.Add(x20.制御点Index)
             End If
         Next
@@ -323,7 +323,7 @@ skip1:
         For i = 0 To a9x.Count - 1
             For j = 0 To MainW.線2D_arr.Count - 1
                 With MainW.線2D_arr(j)
-                    If .type1 = 線2DType1.曲線 Then
+                    If .type1 = 線2DType1.ベジエ Then
                         If .制御点Index = a9x(i) Then GoTo skip2
                     End If
                     If (.起点Index = a9x(i) Or .終点Index = a9x(i)) Then GoTo skip2
