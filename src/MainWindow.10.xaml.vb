@@ -371,6 +371,8 @@ Partial Public Class MainWindow
         _DispatcherTimer.Start()
 
         DrawObj_init()
+        '初回はウィンドウサイズが変わらないので、ここでスライダー等を配置する
+        MainWindow_SizeChanged(Nothing, Nothing)
 
         ' Focus goes to the canvas last so keyboard input reaches it.
         Focus()
