@@ -269,7 +269,7 @@ Public Class 円形ハンドルポイント管理
         Next
 
 
-        ハンドルポイント中点登録(0, 分割数, 中点格納)
+        ハンドルポイント中点登録(ハンドルポイント.Count - 分割数, 分割数, 中点格納)
 
         ' Midpoints go after the ring points; with no 2D lines nothing is appended.
         If 中点格納.Count >= 1 Then
