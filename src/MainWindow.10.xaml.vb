@@ -373,10 +373,13 @@ Partial Public Class MainWindow
         DrawObj_init()
         '初回はウィンドウサイズが変わらないので、ここでスライダー等を配置する
         MainWindow_SizeChanged(Nothing, Nothing)
+        ' The start view fills the view slot, so 視点ロード before any 視点セーブ returns to it.
+        視点保存情報.save()
 
         ' Focus goes to the canvas last so keyboard input reaches it.
         Focus()
         canvas1.Focus()
+        disp_camera位置()
 
     End Sub
 

@@ -37,12 +37,15 @@ Partial Public Class MainWindow
 
     Public Async Sub DrawObj(mode As Integer)
         MouseEnter多角形 = ""
-        ' With no handle points, both drawing layers are cleared and nothing else is redrawn.
+        ' With no handle points, both drawing layers and the sections are cleared, the SVG window
+        ' is reset as at the end of a full drawing, and nothing else is redrawn.
         If (ハンドルポイント管理.ハンドルポイント.Count) = 0 Then
             'WriteableBitmapEx　全クリア
             WPF_Children_Clear2()
             Me.WriteableBitmap_user.Clear(System.Windows.Media.Colors.Transparent)
-            Exit Sub
+            DrawObj_New.mouseOver三角形.Clear()
+            DrawObj_New.ZIndexObj_直線.Clear()
+            GoTo SVG初期化
         End If
 
         ' Control returns to the caller at this await, so callers of DrawObj do not wait for the
@@ -136,6 +139,7 @@ S2:
         DrawObj_New.drawObj_new(mode)
 
         Me.軸描画()
+SVG初期化:
         SVG設定画面.ZIndexObj_直線_SVG.Clear()
         Me.SVG設定画面.Bt_SVG保存.IsEnabled = False
         Me.SVG設定画面.Slider_SVG.IsEnabled = False

@@ -458,12 +458,12 @@ Partial Public Class MainWindow
         Dim mode As String
 
         y座標index = BT_上から_動作Index
+        If y座標index > ec.Count - 1 Then
+            y座標index = ec.Count - 1
+        End If
         If y座標index < 0 Then
             y座標 = 0
         Else
-            If y座標index > ec.Count - 1 Then
-                y座標index = ec.Count - 1
-            End If
             y座標 = ec(y座標index).Y座標初期値
 
         End If

@@ -96,9 +96,9 @@ Partial Public Class MainWindow
         Dim 線2D新 As 線2D_class
         For Each x In 保存情報.線2D
             新しい要素番号 = x.cix
-            ' A grouped rectangle can store a negative cix. It is clamped to 0 so the ixArr lookup
-            ' stays in range.
-            If x.tp1 = 線2DType1.四角形グループ化 And 新しい要素番号 < 0 Then
+            ' A grouped rectangle or a straight line can store a negative cix. It is clamped to 0 so
+            ' the ixArr lookup stays in range.
+            If x.tp1 <> 線2DType1.ベジエ And 新しい要素番号 < 0 Then
                 新しい要素番号 = 0
             End If
             線2D新 = New 線2D_class(ixArr(x.qix), ixArr(新しい要素番号), ixArr(x.zix), CType(x.tp1, 線2DType1), CType(x.tp2, 線2DType2))

@@ -75,7 +75,7 @@ Public Class 円形ハンドルポイント管理
 
         Dim 道路HandleCentor As New Point3D(0, 0, 0)
         Dim IsInit As Boolean = False
-        ' 系統 must be 0 to 4, since brush has five entries and is indexed before any check.
+        ' brush has five entries: a 系統 past the last one takes brush(0).
         Dim brush() As SolidColorBrush = New SolidColorBrush(4) {}
 
         brush(0) = New SolidColorBrush(ColorConverter.ConvertFromString("#FFF8F800"))
@@ -84,10 +84,10 @@ Public Class 円形ハンドルポイント管理
         brush(3) = New SolidColorBrush(ColorConverter.ConvertFromString("#FF989800"))
         brush(4) = New SolidColorBrush(ColorConverter.ConvertFromString("#FF787800"))
 
-        Dim _色選択 As SolidColorBrush = brush(k3.系統)
+        Dim _色選択 As SolidColorBrush = brush(0)
         Dim 色_中点 As New Color With {.A = 255, .R = _色選択.Color.R, .G = _色選択.Color.G, .B = _色選択.Color.B}
 
-        If k3.系統 < ハンドル分割数max Then
+        If k3.系統 < brush.Length Then
             _色選択 = brush(k3.系統)
             色_中点 = New Color With {.A = 255, .R = _色選択.Color.R, .G = _色選択.Color.G, .B = _色選択.Color.B}
         Else
