@@ -247,9 +247,9 @@ Partial Public Class MainWindow
         Me.Width = 1400 : Me.Height = 800
         Me.MinWidth = 1000 : Me.MinHeight = 600
 
-        'キャンバスは下揃え、右側は一覧用に空ける
+        'キャンバスは下揃え、下は縦スライダーがはみ出す25px分、右側は一覧用に空ける
         canvas1.VerticalAlignment = VerticalAlignment.Bottom
-        canvas1.Margin = New Thickness(0, 0, 260, 0)
+        canvas1.Margin = New Thickness(0, 0, 260, 25)
 
         'スライダーは下揃えで横に伸ばす(位置は隠しモード処理とMainWindow_SizeChanged)
         For Each sl As Slider In New Slider() {slider_CamX, slider_zoom, slider_揺さぶり回転, slider_X変更, slider_Y変更, slider_Z変更}
@@ -261,7 +261,7 @@ Partial Public Class MainWindow
         slider_zoom.Minimum = 0 : slider_zoom.Maximum = 20
         For Each lb As Label In New Label() {LB_視点Y回転, LB_ズーム, LB_揺さぶり回転, LB_X変更, LB_Y変更, LB_Z変更}
             lb.VerticalAlignment = VerticalAlignment.Bottom
-            lb.Width = 130 : lb.Height = 20
+            lb.Width = 180 : lb.Height = 20
             lb.Padding = New Thickness(2, 0, 2, 0)
         Next
         slider_X変更.Margin = New Thickness(0, 0, 0, 47) : LB_X変更.Margin = slider_X変更.Margin
@@ -271,6 +271,10 @@ Partial Public Class MainWindow
         slider_CamY.VerticalAlignment = VerticalAlignment.Bottom
         slider_CamY.Width = 25
         slider_CamY.Minimum = -180 : slider_CamY.Maximum = 180
+        '角度のスライダーは1度刻み(point3D回転3は整数の角度で回すため)
+        For Each sl As Slider In New Slider() {slider_CamX, slider_CamY, slider_揺さぶり回転, slider_X変更, slider_Y変更, slider_Z変更}
+            sl.TickFrequency = 1 : sl.IsSnapToTickEnabled = True
+        Next
 
         '右側の一覧
         For Each el As FrameworkElement In New FrameworkElement() {TextBlock_掴み距離, TextBlock_ベジエ, ListBox1, LB_url}

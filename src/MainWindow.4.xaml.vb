@@ -105,14 +105,14 @@ Partial Public Class MainWindow
         設定.モデル座標変更モード = Convert.ToBoolean(reg1.GetValue("モデル座標変更モード", 0))
 
         設定.コマンドボタン整列情報1 = reg1.GetValue("コマンドボタン整列情報1", "*5,BO,1,0,BO,13,10,BO,18,20,BO,BO,22,12,11,3,SP,6,24")
-        設定.コマンドボタン整列情報2 = reg1.GetValue("コマンドボタン整列情報2", "*25,BO,2,4,BO,14,SP,BO,17,19,BO,BO,26,15,9,7,28,16,23,8,21")
+        設定.コマンドボタン整列情報2 = reg1.GetValue("コマンドボタン整列情報2", "*25,BO,2,4,BO,14,SP,BO,17,19,BO,BO,26,15,9,7,27,16,23,8,21")
 
 
         設定.背景画像ファイル名 = reg1.GetValue("背景画像ファイル名", "")
         ' The stored image path is cleared if the file no longer exists, so no missing image is
         ' loaded later.
         If System.IO.File.Exists(設定.背景画像ファイル名) = False Then 設定.背景画像ファイル名 = ""
-        設定.背景表示ONOFF = Convert.ToBoolean(reg1.GetValue("背景表示ONOFF", 0))
+        設定.背景表示ONOFF = Convert.ToBoolean(reg1.GetValue("背景表示ONOFF", 1))
         設定.多角形塗りつぶしOpacity = reg1.GetValue("多角形塗りつぶしOpacity", 0.4F)
         設定.マウスホイール向き反転 = Convert.ToBoolean(reg1.GetValue("マウスホイール向き反転", 0))
 

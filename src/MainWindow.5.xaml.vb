@@ -38,8 +38,9 @@ Partial Public Class MainWindow
         ' Splits the fixed length of 100 into x and y parts along that direction. For example, b =
         ' 1 gives about 70.7 for each.
         X_2Dlen = Sqrt(長さ ^ 2 * (b ^ 2 / (b ^ 2 + 1))) * Sign(c.X - X1)
-        ' A NaN x part is treated as zero, so y takes the full length.
-        If Single.IsNaN(X_2Dlen) Then X_2Dlen = 0
+        ' A NaN x part comes from a level axis (dy = 0, so b is infinite), which takes the full
+        ' length in x; y then gets 0.
+        If Single.IsNaN(X_2Dlen) Then X_2Dlen = 長さ * Sign(c.X - X1)
         If Abs(X_2Dlen) < 0.00001 Then
             Y_2Dlen = Abs(長さ) * Sign(c.Y - Y1)
         Else

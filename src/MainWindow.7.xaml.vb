@@ -32,6 +32,7 @@ Partial Public Class MainWindow
             item.point_3D = zure
         Next
         円形ハンドルポイント管理.移動前座標Clear()
+        disp_camera位置()
         DrawObj(0)
     End Sub
 
@@ -53,6 +54,7 @@ Partial Public Class MainWindow
             item.point_3D = zure
         Next
         円形ハンドルポイント管理.移動前座標Clear()
+        disp_camera位置()
         DrawObj(0)
     End Sub
 
@@ -73,6 +75,7 @@ Partial Public Class MainWindow
             item.point_3D = zure
         Next
         円形ハンドルポイント管理.移動前座標Clear()
+        disp_camera位置()
         DrawObj(0)
     End Sub
 

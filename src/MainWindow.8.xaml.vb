@@ -477,6 +477,8 @@ Partial Public Class MainWindow
     Private Sub slider_原点回転_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double)) Handles slider_揺さぶり回転.ValueChanged
 
         If Disable_Slider_Cam_ValuechangedAct Then
+            ' The view was set along with the slider, so the next roll counts from this value.
+            前回の原点回転角度 = slider_揺さぶり回転.Value
             Return
         End If
 

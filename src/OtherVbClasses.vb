@@ -21,7 +21,7 @@ Public Class 設定
     Public Const constSVG線表示太さ As Integer = 3
     Public Const constSVG線出力太さ As Integer = 1
     Public Const constボタン整列情報1 As String = "*5,BO,1,0,BO,13,10,BO,18,20,BO,BO,22,12,11,3,SP,6,24"
-    Public Const constボタン整列情報2 As String = "*25,BO,2,4,BO,14,SP,BO,17,19,BO,BO,26,15,9,7,28,16,23,8,21"
+    Public Const constボタン整列情報2 As String = "*25,BO,2,4,BO,14,SP,BO,17,19,BO,BO,26,15,9,7,27,16,23,8,21"
 
     'ブロック移動用
     Public Const ブロックctrl_掴み距離初期値 As Integer = 3
