@@ -17,10 +17,11 @@ Public Class DXF入出力
     Public Shared Property 接続線arr As List(Of Tuple(Of Integer, Integer))
 
     ''' <summary>
-    ''' Resets vertices, edges and the pushed-back pair only. 三角形配列, 面数2 and the 3DFACE count keep
+    ''' Resets vertices, edges, 三角形配列 and the pushed-back pair only. 面数2 and the 3DFACE count keep
     ''' growing across calls.
     ''' </summary>
     Public Shared Sub readDXF(fs As String)
+        GrobalProperties.三角形配列.Clear()
         DXF入出力.頂点arr = New Generic.List(Of 頂点Class)()
         DXF入出力.接続線arr = New List(Of Tuple(Of Integer, Integer))
         DXF入出力.一つ前のdata.init()

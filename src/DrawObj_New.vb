@@ -303,10 +303,12 @@ Public Class DrawObj_New
 
             path.Opacity = 設定.多角形塗りつぶしOpacity
             path.ToolTip = "Lips(" & t & "): " & te.Item1 & " " & te.Item2
-            Dim centerPoint = 三角形に分割(構成点List, {te.Item1, te.Item2}, {t2.Item1, t2.Item2})
-            Dim distance = MainW.GetDistance3D(camera_point, centerPoint)
+            Dim distance As Single
             If te.Item3 Then
                 distance = Single.MaxValue
+            Else
+                Dim centerPoint = 三角形に分割(構成点List, {te.Item1, te.Item2}, {t2.Item1, t2.Item2})
+                distance = MainW.GetDistance3D(camera_point, centerPoint)
             End If
             Dim s = New Tuple(Of Single, Path)(distance, path)
             path表示用多角形.Add(s)

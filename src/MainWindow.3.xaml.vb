@@ -322,8 +322,8 @@ Partial Public Class MainWindow
     Private Sub Set_Im1サイズ位置()
         ix1_left = CInt(Canvas.GetLeft(im1))
         ix1_top = CInt(Canvas.GetTop(im1))
-        ix1_width = CInt(im1.ActualWidth)
-        ix1_height = CInt(im1.ActualHeight)
+        ix1_width = CInt(im1.Width)
+        ix1_height = CInt(im1.Height)
     End Sub
 
     'マウスカーソル
@@ -345,7 +345,7 @@ Partial Public Class MainWindow
     End Sub
 
     'デフォルトモードに戻る
-    Private Sub Button_初期モード_Click1(sender As Object, e As RoutedEventArgs) Handles Button_デフォルトモード.Click
+    Friend Sub Button_初期モード_Click1(sender As Object, e As RoutedEventArgs) Handles Button_デフォルトモード.Click
         背景画像TB.Visibility = Windows.Visibility.Hidden
         myAdorner1.ハンドルポイント削除()
         プログラム動作モード = Enumプログラム動作モード._Default

@@ -255,6 +255,7 @@ Partial Public Class MainWindow
         円形ハンドルポイント管理.init()
         円形ハンドルポイント管理.円形ハンドル追加()
         ハンドル表示サブツール画面.ListBox_refresh()
+        多角形解除画面.SetItemSource()
         組み合わせテストClass.三角形四角形抽出()
 
         DrawObj(0)

@@ -45,7 +45,7 @@ Partial Public Class MainWindow
 
         If プログラム動作モード = Enumプログラム動作モード.背景画像操作 Then
             Dim b As Rect
-            b = New Rect(Canvas.GetLeft(im1), Canvas.GetTop(im1), im1.ActualWidth, im1.ActualHeight)
+            b = New Rect(Canvas.GetLeft(im1), Canvas.GetTop(im1), im1.Width, im1.Height)
             If b.Contains(po) Then
                 IsOn_im1 = True
             Else

@@ -51,11 +51,11 @@ Public Class 背景画像Toolbox
         End If
     End Sub
 
-    '閉じるボタンでは隠すだけ
+    '閉じるボタンでは隠してデフォルトモードに戻る
     Private Sub 背景画像Toolbox_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         If Is終了 Then Return
         e.Cancel = True
-        Me.Visibility = Visibility.Hidden
+        MainW.Button_初期モード_Click1(Nothing, Nothing)
     End Sub
 
     Public Sub _close()
