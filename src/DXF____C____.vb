@@ -35,12 +35,13 @@ Public Class DXF入出力
     End Sub
 
     ''' <summary>
-    ''' Stops at end of file or at the first SEQEND pair seen at this level.
+    ''' Stops at end of file. A SEQEND seen at this level, such as one ending a block insert's
+    ''' attributes, is passed over.
     ''' </summary>
     Public Shared Sub DXF解析Lv1(ByVal reader As StreamReader)
         While True
             Dim l = read2Lines(reader)
-            If l.IsEnd OrElse (l.s1 = "0" And l.s2 = "SEQEND") Then
+            If l.IsEnd Then
                 Exit While
             End If
             If l.s1 = "0" And l.s2 = "POLYLINE" Then
@@ -73,9 +74,9 @@ Public Class DXF入出力
             If l.IsEnd Then
                 Exit While
             End If
-            ' Only a following 3DFACE or VERTEX, or end of file, ends the face, and that pair is
-            ' pushed back for the caller. Other group-0 pairs are read on as data.
-            If (i > 0) And ((l.s1 = "0" And l.s2 = "3DFACE") Or (l.s1 = "0" And l.s2 = "VERTEX")) Then
+            ' Any following group-0 pair (the next entity or the section end), or end of file, ends
+            ' the face, and that pair is pushed back for the caller.
+            If (i > 0) And l.s1 = "0" Then
                 readback(l)
                 Exit While
             End If
@@ -346,11 +347,11 @@ Public Class DXF入出力
         ' 三角形arrを渡す
         Dim serializer As DataContractSerializer = New DataContractSerializer(GetType(System.Collections.Generic.List(Of 三角形Structure)))
         ' ファイルを開く
-        Dim sr As XmlReader = XmlReader.Create(file)
+        Using sr As XmlReader = XmlReader.Create(file)
 
-        ' XMLファイルから読み込み、逆シリアル化する
-        GrobalProperties.三角形配列 = CType(serializer.ReadObject(sr), System.Collections.Generic.List(Of 三角形Structure))
-        ' ファイルを閉じる
-        sr.Close()
+            ' XMLファイルから読み込み、逆シリアル化する
+            GrobalProperties.三角形配列 = CType(serializer.ReadObject(sr), System.Collections.Generic.List(Of 三角形Structure))
+            ' ファイルを閉じる
+        End Using
     End Sub
 End Class

@@ -204,6 +204,9 @@ Public Class DrawObj_New
                 Dim p As Point3D = ハンドルポイント管理.ハンドルポイント(ta.Item1.終点Index).point_3D
                 構成点List.Add(p)
             Next
+            ' An edge that is not drawn left the loop early, so this polygon is skipped like a lips
+            ' region whose line is not drawn.
+            If i < 角数 Then Continue For
 
             path_string = path_string & " Z"
             Dim path As New System.Windows.Shapes.Path
@@ -587,9 +590,9 @@ Public Class DrawObj_New
         Dim t1 As Single = (p4.Y - p3.Y) * (p4.X - p1.X) - (p4.X - p3.X) * (p4.Y - p1.Y)
         Dim t2 As Single = (p2.X - p1.X) * (p4.Y - p1.Y) - (p2.Y - p1.Y) * (p4.X - p1.X)
         Dim t3 As Single = (p2.X - p1.X) * (p4.Y - p3.Y) - (p2.Y - p1.Y) * (p4.X - p3.X)
-        ' Parallel segments give t3 = 0 and return here. Only a positive t3 of at least 0.00001
-        ' goes on to the division.
-        If t3 < 0.00001 Then
+        ' Parallel segments give t3 = 0 and return here. A t3 of either sign whose size is at
+        ' least 0.00001 goes on to the division.
+        If Math.Abs(t3) < 0.00001 Then
             Return cross
         End If
         Dim m As Single = t1 / t3
@@ -736,12 +739,12 @@ Public Class DrawObj_New
                 If interval >= path_interval Then
                     interval = 0
                     newBezierP.Add(p2_1d)
-                    new3DP.Add(obj.ベジエ通過点3D(iii))
+                    new3DP.Add(obj.ベジエ通過点3D(iii + 1))
                 End If
             Next
             Dim p As Point = obj.ベジエ通過点2D(obj.ベジエ通過点2D.Count - 1)
             ' The last point is always kept, and only once.
-            If newBezierP.Contains(p) = False Then
+            If newBezierP(newBezierP.Count - 1) <> p Then
                 newBezierP.Add(p)
                 new3DP.Add(obj.ベジエ通過点3D(obj.ベジエ通過点3D.Count - 1))
             End If

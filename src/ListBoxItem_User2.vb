@@ -187,6 +187,7 @@ Friend Class ListBoxItem_User2
 
             MessageBox.Show(fs & "は無効なファイル名です。")
 
+            bi = New BitmapImage
             bi.BeginInit()
             bi.UriSource = New System.Uri(fs0, UriKind.Absolute)
             bi.EndInit()

@@ -133,8 +133,8 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Copies the listed embedded resources into folder fs. Manifest names carry a namespace
-    ''' prefix, so they are matched by suffix. Any exception stops the copy silently and leaves
-    ''' later files unwritten.
+    ''' prefix, so they are matched by suffix. An existing file is overwritten whole. Any exception
+    ''' stops the copy silently and leaves later files unwritten.
     ''' </summary>
     Public Sub リソース吐き出し(fs As String)
         Dim s() As String
@@ -157,9 +157,10 @@ Partial Public Class MainWindow
                         resStream = asm.GetManifestResourceStream(str)
 
                         ''ファイル出力
-                        Using writeStream As FileStream = IO.File.OpenWrite(fs + "\" + f)
+                        Using writeStream As FileStream = IO.File.Create(fs + "\" + f)
                             resStream.CopyTo(writeStream)
                         End Using
+                        resStream.Close()
                         ' A resource name can end with only one of the listed names, so the search
                         ' moves on to the next resource.
                         Exit For

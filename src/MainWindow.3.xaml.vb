@@ -97,7 +97,7 @@ Partial Public Class MainWindow
         For Each child2w In LogicalTreeHelper.GetChildren(grid1)
             If TypeOf child2w Is Label Then
                 Dim label1 As Label = CType(child2w, Label)
-                If label1.Name = "Label_test1" Then
+                If label1.Name = "Label_test1" AndAlso ボタンイベント登録回数 < 1 Then
                     AddHandler label1.MouseEnter, AddressOf Me.Label_MouseEnter
                     AddHandler label1.MouseLeave, AddressOf Me.Label_MouseLeave
                 End If
@@ -510,6 +510,10 @@ Partial Public Class MainWindow
         ' "<folder>\<base>.xml". For example, choosing C:\m\a.dat reads C:\m\a.xml.
         fs2 = System.IO.Path.GetDirectoryName(fs) + "\" + IO.Path.GetFileNameWithoutExtension(fs)
         fsTarget1 = fs2 + ".xml"
+        If Not IO.File.Exists(fsTarget1) Then
+            MessageBox.Show("ファイルが見つかりません。" + vbCrLf + fsTarget1)
+            Exit Sub
+        End If
         'モディファイチェック
         Dim s2 = xml情報を読む(fsTarget1)
         ' An empty maker value is the only thing checked before the install is refused.

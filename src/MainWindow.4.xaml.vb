@@ -379,7 +379,7 @@ SVG出力_色補助線_PASS:
         Dim pp = e.GetPosition(canvas1)
         ' The press and release at the same spot count as a click, not a drag. A click on an empty
         ' model opens the load dialog.
-        If Drag開始時mouse座標.X = pp.X And Drag開始時mouse座標.Y = pp.Y Then
+        If Drag開始時mouse座標.X = CInt(pp.X) And Drag開始時mouse座標.Y = CInt(pp.Y) Then
             If 線2D_arr.Count < 1 And ハンドルポイント管理.ハンドルポイント.Count < 1 Then BT_load_Click(Nothing, Nothing)
             DrawObj(0)
         End If

@@ -96,12 +96,12 @@ Partial Public Class MainWindow
         Dim 線2D新 As 線2D_class
         For Each x In 保存情報.線2D
             新しい要素番号 = x.cix
-            ' A grouped rectangle or a straight line can store a negative cix. It is clamped to 0 so
-            ' the ixArr lookup stays in range.
-            If x.tp1 <> 線2DType1.ベジエ And 新しい要素番号 < 0 Then
-                新しい要素番号 = 0
+            ' Only a Bezier's cix names a point, so only it goes through ixArr. Other line types keep
+            ' the stored value, as BT_load_Click_xml does.
+            If x.tp1 = 線2DType1.ベジエ Then
+                新しい要素番号 = ixArr(新しい要素番号)
             End If
-            線2D新 = New 線2D_class(ixArr(x.qix), ixArr(新しい要素番号), ixArr(x.zix), CType(x.tp1, 線2DType1), CType(x.tp2, 線2DType2))
+            線2D新 = New 線2D_class(ixArr(x.qix), 新しい要素番号, ixArr(x.zix), CType(x.tp1, 線2DType1), CType(x.tp2, 線2DType2))
 
             ' A line that matches an existing one by IsSame is skipped, so merging the same file
             ' twice adds no duplicate lines.

@@ -177,15 +177,15 @@ Public Class 線2D_class
         ' from the current handle points, not copied from this line. Only the 2D sample list is
         ' copied; the 3D samples and segment flags stay empty and need initialising before draw.
         Dim k As New 線2D_class(終点Index, 制御点Index, 起点Index, type1, type2)
-        k.始点2D = ハンドルポイント管理.ハンドルポイント(起点Index).point_2D
+        k.始点2D = ハンドルポイント管理.ハンドルポイント(終点Index).point_2D
         If k.type1 = 線2DType1.ベジエ Then
             k.制御点2D = ハンドルポイント管理.ハンドルポイント(制御点Index).point_2D
             k.制御点3D = ハンドルポイント管理.ハンドルポイント(制御点Index).point_3D
         End If
 
-        k.終点2D = ハンドルポイント管理.ハンドルポイント(終点Index).point_2D
-        k.始点3D = ハンドルポイント管理.ハンドルポイント(起点Index).point_3D
-        k.終点3D = ハンドルポイント管理.ハンドルポイント(終点Index).point_3D
+        k.終点2D = ハンドルポイント管理.ハンドルポイント(起点Index).point_2D
+        k.始点3D = ハンドルポイント管理.ハンドルポイント(終点Index).point_3D
+        k.終点3D = ハンドルポイント管理.ハンドルポイント(起点Index).point_3D
         k.ベジエ通過点2D = New List(Of System.Drawing.Point)(Me.ベジエ通過点2D)
         k.ベジエ通過点2D.Reverse()
         k.ベジエ通過点中点3D = Me.ベジエ通過点中点3D

@@ -721,7 +721,8 @@ Partial Public Class MainWindow
         Dim data As New ぷりスカ保存用10
 
         ' A path inside the roaming folder re-prompts until another folder is picked or the dialog
-        ' is cancelled. Cancel is detected by an empty FileName, not by the dialog result.
+        ' is cancelled. Cancel is detected by an empty FileName, cleared before each showing, not
+        ' by the dialog result.
         If Path.GetDirectoryName(fileName) = roamingフォルダー名 Then
             Dim dlg As New Microsoft.Win32.SaveFileDialog()
             dlg.Title = "ぷりスカ３Ｄモデルファイルのセーブ"
@@ -734,6 +735,7 @@ Partial Public Class MainWindow
 
             Do
                 dlg.InitialDirectory = 保存先フォルダー
+                dlg.FileName = ""
                 dlg.ShowDialog()
                 If dlg.FileName = "" OrElse Path.GetDirectoryName(dlg.FileName) <> roamingフォルダー名 Then Exit Do
                 System.Windows.Forms.MessageBox.Show("システムフォルダーには保存できません。")

@@ -61,6 +61,9 @@ Public Class 組み合わせテストClass
                     If a0.終点Index = c Then 接する点(c).Add(a0.起点Index)
                 Next
             Next
+        Else
+            ' No lines: an empty table, so the search below is skipped.
+            ReDim 接する点(-1)
         End If
 
         '三角形探索-------
@@ -208,7 +211,7 @@ skip:
                 If MainW.探索2DLine2(.Item1(0), .Item1(1)) Is Nothing OrElse
                     MainW.探索2DLine2(.Item1(1), .Item1(2)) Is Nothing OrElse
                     MainW.探索2DLine2(.Item1(2), .Item1(0)) Is Nothing Then
-                    探索結果＿三角形(c) = Tuple.Create({0, 0, 0}, True)
+                    探索結果＿三角形.RemoveAt(c)
                     探索結果＿三角形str.RemoveAt(c)
                 End If
             End With
