@@ -141,7 +141,7 @@ Partial Public Class MainWindow
         hixidx = ハンドルポイント管理.ハンドルポイント(ix)
         kaitenn_jikuXX = hixidx.系統
         mv = 移動対象点_3D座標移動(hixidx, po, kaitenn_jikuXX)
-        Dim en As 円形ハンドルポイント管理_0 = 円形ハンドルポイント管理.円形ハンドルポイント_arr(kaitenn_jikuXX)
+        Dim en As 円形ハンドルポイントclass = 円形ハンドルポイント管理.円形ハンドルポイント_arr(kaitenn_jikuXX)
 
         ' This is the arc length between neighbouring divisions of the ring: radius 10 with 8
         ' divisions gives 10 × 2π / 8 ≈ 7.85.
@@ -249,7 +249,7 @@ Partial Public Class MainWindow
             Return 垂直平面との交点
         Else
             Dim td As Media3D.Vector3D
-            Dim p As 円形ハンドルポイント管理_0
+            Dim p As 円形ハンドルポイントclass
             p = 円形ハンドルポイント管理.円形ハンドルポイント_arr(系統)
             dist = p.中心からの距離初期値 * 2 * Math.PI / p.分割数
             td = New Media3D.Vector3D(垂直平面との交点.X - ハンドルポイント.ドラッグ前point_3D.X, 垂直平面との交点.Y - ハンドルポイント.ドラッグ前point_3D.Y, 垂直平面との交点.Z - ハンドルポイント.ドラッグ前point_3D.Z)
@@ -455,7 +455,7 @@ Partial Public Class MainWindow
     ''' Count-1, then back to the origin. With 3 rings the order is -1, 0, 1, 2, -1.
     ''' </summary>
     Private Sub BT_横から_Click(sender As Object, e As RoutedEventArgs) Handles Button_モデル横.Click
-        Dim ec As List(Of 円形ハンドルポイント管理_0) = 円形ハンドルポイント管理.円形ハンドルポイント_arr
+        Dim ec As List(Of 円形ハンドルポイントclass) = 円形ハンドルポイント管理.円形ハンドルポイント_arr
         Dim y座標index As Integer
         Dim y座標 As Single
         Dim mode As String

@@ -14,7 +14,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' i1からi2へのベジエ線。制御点は二点の中点の向きで、Y軸からの距離r、高さy。
     ''' </summary>
-    Public Sub settest3(i1 As Integer, i2 As Integer, r As Single, y As Single, 線type As 線2DType2, 系統 As Integer)
+    Public Sub ベジエ線追加(i1 As Integer, i2 As Integer, r As Single, y As Single, 線type As 線2DType2, 系統 As Integer)
         Dim p1 = ハンドルポイント管理.ハンドルポイント(i1).point_3D
         Dim p2 = ハンドルポイント管理.ハンドルポイント(i2).point_3D
         Dim ix = Setハンドルポイントat度(r, y, atn2ToJiaodu(p1.X + p2.X, p1.Z + p2.Z), 系統)
@@ -22,18 +22,18 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' settest3の制御点の高さを二点の平均にしたもの。
+    ''' ベジエ線追加の制御点の高さを二点の平均にしたもの。
     ''' </summary>
-    Public Sub settest2(i1 As Integer, i2 As Integer, r As Single, 線type As 線2DType2, 系統 As Integer)
+    Public Sub ベジエ線追加_平均高さ(i1 As Integer, i2 As Integer, r As Single, 線type As 線2DType2, 系統 As Integer)
         Dim n = ハンドルポイント管理.ハンドルポイント
-        settest3(i1, i2, r, (n(i1).point_3D.Y + n(i2).point_3D.Y) / 2, 線type, 系統)
+        ベジエ線追加(i1, i2, r, (n(i1).point_3D.Y + n(i2).point_3D.Y) / 2, 線type, 系統)
     End Sub
 
     ''' <summary>
-    ''' settest2で、制御点の系統はi1の系統。
+    ''' ベジエ線追加_平均高さで、制御点の系統はi1の系統。
     ''' </summary>
-    Public Sub settest4(i1 As Integer, i2 As Integer, r As Single, 線type As 線2DType2)
-        settest2(i1, i2, r, 線type, ハンドルポイント管理.ハンドルポイント(i1).系統)
+    Public Sub ベジエ線追加_起点系統(i1 As Integer, i2 As Integer, r As Single, 線type As 線2DType2)
+        ベジエ線追加_平均高さ(i1, i2, r, 線type, ハンドルポイント管理.ハンドルポイント(i1).系統)
     End Sub
 
     Public Sub Setハンドルポイント(x As Single, y As Single, z As Single, 系統 As Integer, name As String)
@@ -57,7 +57,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' 名前の点をY軸へ半分寄せた点(targetに入れる)と、その間の制御点を足し、寄せた点から名前の点へ補助線を引く。
     ''' </summary>
-    Public Sub test0306(name As String, target As List(Of Integer), type1 As 線2DType1, 系統 As Integer)
+    Public Sub 寄せ点と補助線追加(name As String, target As List(Of Integer), type1 As 線2DType1, 系統 As Integer)
         Dim i0 = ハンドルポイント名index(name)
         Dim p = ハンドルポイント管理.ハンドルポイント(i0).point_3D
         ハンドルポイント管理.ハンドルポイントAdd(New Media3D.Point3D(p.X / 2, p.Y, p.Z / 2), ハンドルポイント属性.通常, 系統, "")

@@ -64,7 +64,7 @@ Partial Public Class MainWindow
         pn = 1
 
         ' Points alternate between two radii, 3.4 and 2.8. The angles are listed out of order (35
-        ' before 25), so list order, not angle order, sets the indices settest2 uses.
+        ' before 25), so list order, not angle order, sets the indices ベジエ線追加_平均高さ uses.
         level = 3.4
         inSpace = -5
         z_level = 2.8
@@ -93,16 +93,16 @@ Partial Public Class MainWindow
         level = 3.3
         ' The literal positions 0 to 17 match the 18 points above only when those are the first
         ' points in the list.
-        settest2(0, 1, 3, 線2DType2.通常, iro)
-        settest2(2, 3, level, 線2DType2.通常, iro)
-        settest2(4, 5, level, 線2DType2.通常, iro)
-        settest2(6, 7, level, 線2DType2.通常, iro)
-        settest2(8, 9, 3, 線2DType2.通常, iro)
-        settest2(9, 10, 3, 線2DType2.通常, iro)
-        settest2(11, 12, level, 線2DType2.通常, iro)
-        settest2(13, 14, level, 線2DType2.通常, iro)
-        settest2(15, 16, level, 線2DType2.通常, iro)
-        settest2(17, 0, 3, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(0, 1, 3, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(2, 3, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(4, 5, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(6, 7, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(8, 9, 3, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(9, 10, 3, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(11, 12, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(13, 14, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(15, 16, level, 線2DType2.通常, iro)
+        ベジエ線追加_平均高さ(17, 0, 3, 線2DType2.通常, iro)
 
         線2D_arr.Add(New 線2D_class(1, 0, 2, 線2DType1.直線, 線2DType2.通常))
         線2D_arr.Add(New 線2D_class(3, 0, 4, 線2DType1.直線, 線2DType2.通常))
@@ -271,7 +271,7 @@ Partial Public Class MainWindow
             ' less 0.5, so each curve between pairs dips below its ends.
             y3 = (hp1.point_3D.Y + hp0.point_3D.Y) / 2 - 0.5
 
-            settest3(sp + 1, last_sp, 2.2 - z1 * 0.5, y3, 線2DType2.通常, p0)
+            ベジエ線追加(sp + 1, last_sp, 2.2 - z1 * 0.5, y3, 線2DType2.通常, p0)
 
             線2D_arr.Add(New 線2D_class(sp, 0, sp + 1, 線2DType1.直線, 線2DType2.通常))
             target1.Add(sp)
@@ -425,7 +425,7 @@ Partial Public Class MainWindow
 
             y3 = (hp1.point_3D.Y + hp0.point_3D.Y) / 2 - 0.5
 
-            settest3(sp + 1, last_sp, 2.2 - z1 * 0.5, y3, 線2DType2.通常, p0)
+            ベジエ線追加(sp + 1, last_sp, 2.2 - z1 * 0.5, y3, 線2DType2.通常, p0)
 
             線2D_arr.Add(New 線2D_class(sp, 0, sp + 1, 線2DType1.直線, 線2DType2.通常))
             target1.Add(sp)
@@ -507,11 +507,11 @@ Partial Public Class MainWindow
 
 
             '次に相手候補の変数
-            settest3(sp1, sp1 + 1, 2.4, -2.8, 線2DType2.通常, hp0 + 1)
+            ベジエ線追加(sp1, sp1 + 1, 2.4, -2.8, 線2DType2.通常, hp0 + 1)
 
             ' The first call spans a pair. The second runs from the pair's second point to the
             ' next pair's first point, which on the last pass is sp2.
-            settest3(sp1 + 1, sp0, 2.4, -2.4, 線2DType2.通常, hp0 + 1)
+            ベジエ線追加(sp1 + 1, sp0, 2.4, -2.4, 線2DType2.通常, hp0 + 1)
 
             sp1 = sp0
         Next
@@ -566,9 +566,9 @@ Partial Public Class MainWindow
 
 
             '次に相手候補の変数
-            settest3(sp1, sp1 + 1, 2.15, y - 0.7, 線2DType2.通常, hp0)
+            ベジエ線追加(sp1, sp1 + 1, 2.15, y - 0.7, 線2DType2.通常, hp0)
 
-            settest3(sp1 + 1, sp0, 1.9, y + 0.35, 線2DType2.通常, hp0)
+            ベジエ線追加(sp1 + 1, sp0, 1.9, y + 0.35, 線2DType2.通常, hp0)
 
             sp1 = sp0
         Next
@@ -664,26 +664,26 @@ Partial Public Class MainWindow
         線2D_arr_Add2("15c", "16c", "17c", 線2DType1.ベジエ, 線2DType2.通常)
         線2D_arr_Add2("17c", "18c", "19c", 線2DType1.ベジエ, 線2DType2.通常)
 
-        test0306("3", target0, 線2DType1.ベジエ, 2)
-        test0306("5", target0, 線2DType1.ベジエ, 2)
-        test0306("7", target0, 線2DType1.ベジエ, 2)
-        test0306("9", target0, 線2DType1.ベジエ, 2)
-        test0306("11", target0, 線2DType1.ベジエ, 2)
-        test0306("13", target0, 線2DType1.ベジエ, 2)
-        test0306("15", target0, 線2DType1.ベジエ, 2)
-        test0306("17", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("3", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("5", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("7", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("9", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("11", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("13", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("15", target0, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("17", target0, 線2DType1.ベジエ, 2)
 
-        test0306("3c", target1, 線2DType1.ベジエ, 2)
-        test0306("5c", target1, 線2DType1.ベジエ, 2)
-        test0306("7c", target1, 線2DType1.ベジエ, 2)
-        test0306("9c", target1, 線2DType1.ベジエ, 2)
-        test0306("11c", target1, 線2DType1.ベジエ, 2)
-        test0306("13c", target1, 線2DType1.ベジエ, 2)
-        test0306("15c", target1, 線2DType1.ベジエ, 2)
-        test0306("17c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("3c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("5c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("7c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("9c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("11c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("13c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("15c", target1, 線2DType1.ベジエ, 2)
+        寄せ点と補助線追加("17c", target1, 線2DType1.ベジエ, 2)
 
         ' The loop stops at Count - 2 so i + 1 stays in range. target1 is read with the same i, so
-        ' it must be at least as long as target0; both get eight test0306 calls. The literal
+        ' it must be at least as long as target0; both get eight 寄せ点と補助線追加 calls. The literal
         ' indices after this loop are absolute list positions and shift if any earlier point is
         ' added or removed.
         For i = 0 To target0.Count - 2 Step 1

@@ -496,19 +496,19 @@ Partial Public Class MainWindow
         Next
 
         ' The first two arguments are handle indices from the points added above.
-        settest4(0, 3, 2.2, 線2DType2.通常)
-        settest4(0, 1, 2.3, 線2DType2.通常)
-        settest4(0, 5, 2.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(0, 3, 2.2, 線2DType2.通常)
+        ベジエ線追加_起点系統(0, 1, 2.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(0, 5, 2.3, 線2DType2.通常)
 
-        settest4(2, 1, 2.8, 線2DType2.通常)
-        settest4(4, 3, 2.8, 線2DType2.通常)
-        settest4(6, 5, 2.8, 線2DType2.通常)
+        ベジエ線追加_起点系統(2, 1, 2.8, 線2DType2.通常)
+        ベジエ線追加_起点系統(4, 3, 2.8, 線2DType2.通常)
+        ベジエ線追加_起点系統(6, 5, 2.8, 線2DType2.通常)
 
-        settest4(2, 4, 3.3, 線2DType2.通常)
-        settest4(4, 6, 3.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(2, 4, 3.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(4, 6, 3.3, 線2DType2.通常)
 
-        settest4(1, 3, 2.3, 線2DType2.通常)
-        settest4(3, 5, 2.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(1, 3, 2.3, 線2DType2.通常)
+        ベジエ線追加_起点系統(3, 5, 2.3, 線2DType2.通常)
 
     End Sub
 

@@ -106,7 +106,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' p1とp2の間の制御点。高さは上下分配比率で分け、Y軸からの距離はr、向きはp1の角度。
     ''' </summary>
-    Public Function Settest1(p1 As Media3D.Point3D, p2 As Media3D.Point3D, r As Single, 上下分配比率 As Single) As Media3D.Point3D
+    Public Function 制御点位置(p1 As Media3D.Point3D, p2 As Media3D.Point3D, r As Single, 上下分配比率 As Single) As Media3D.Point3D
         Dim rad As Double = Math.PI / 180 * atn2ToJiaodu(p1.X, p1.Z)
         Return New Media3D.Point3D(r * Math.Sin(rad), p1.Y + (p2.Y - p1.Y) * 上下分配比率, r * Math.Cos(rad))
     End Function

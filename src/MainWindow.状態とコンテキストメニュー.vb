@@ -65,16 +65,16 @@ Partial Public Class MainWindow
     Public Property 水平方向ベクトル As Media3D.Point3D = New Media3D.Point3D(1, 0, 0)
     Public Property 垂直方向ベクトル As Media3D.Point3D = New Media3D.Point3D(0, 1, 0)
     Public Property 線2D_WPFLine As New List(Of System.Tuple(Of System.Windows.Shapes.Line, 線2D_class))
-    Private Property プログラム__動作モード As Enumプログラム動作モード
+    Private Property _プログラム動作モード As Enumプログラム動作モード
     ''' <summary>
     ''' Every set refreshes the mode button borders, even when the value does not change.
     ''' </summary>
     Public Property プログラム動作モード As Enumプログラム動作モード
         Get
-            Return プログラム__動作モード
+            Return _プログラム動作モード
         End Get
         Set(value As Enumプログラム動作モード)
-            プログラム__動作モード = value
+            _プログラム動作モード = value
             Me.モードボタン枠線表示()
         End Set
     End Property

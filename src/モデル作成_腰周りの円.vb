@@ -50,7 +50,7 @@ Public Class モデル作成_腰周りの円
         p3_0 = ハンドルポイント管理.ハンドルポイント(i0).point_3D
         角度 = MainW.atn2ToJiaodu(p3_0.X, p3_0.Z)
         p3_追加分点 = get追加点座標(角度)
-        p3_制御点 = MainW.Settest1(p3_0, p3_追加分点, 縦中間点r * 1.1, 上下分配比率)
+        p3_制御点 = MainW.制御点位置(p3_0, p3_追加分点, 縦中間点r * 1.1, 上下分配比率)
         ハンドルポイント管理.ハンドルポイントAdd(p3_追加分点, ハンドルポイント属性.通常, 系統, "")
         ハンドルポイント管理.ハンドルポイントAdd(p3_制御点, ハンドルポイント属性.通常, 縦中間点系統, "")
         ' ix3 is the control point, and ix3 - 1 is the ring point added just before it.

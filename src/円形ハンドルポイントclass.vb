@@ -2,7 +2,7 @@
 ''' 系統とは円形ハンドル
 ''' </summary>
 ''' <remarks></remarks>
-Public Class 円形ハンドルポイント管理_0
+Public Class 円形ハンドルポイントclass
     Public Property 系統 As Integer 'とりあえず15まで
     Public Property 分割数 As Integer
     Public Property IsShow1 As Boolean = True '円形ハンドル表示します

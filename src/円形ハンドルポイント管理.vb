@@ -6,7 +6,7 @@ Imports System.Windows.Media.Media3D
 ''' at ポイント開始index: 分割数 ring points, then 分割数 midpoints.
 ''' </summary>
 Public Class 円形ハンドルポイント管理
-    Public Shared Property 円形ハンドルポイント_arr As New List(Of 円形ハンドルポイント管理_0)
+    Public Shared Property 円形ハンドルポイント_arr As New List(Of 円形ハンドルポイントclass)
 
     Public Shared Property 中点格納 As New List(Of Point3D)
 
@@ -18,7 +18,7 @@ Public Class 円形ハンドルポイント管理
 
     Public Shared Function Is表示対象(系統 As Integer) As Boolean
 
-        For Each k As 円形ハンドルポイント管理_0 In 円形ハンドルポイント_arr
+        For Each k As 円形ハンドルポイントclass In 円形ハンドルポイント_arr
             If k.系統 = 系統 And k.IsShow1 Then
                 Return True
             End If
@@ -28,7 +28,7 @@ Public Class 円形ハンドルポイント管理
 
     Public Shared Function Is表示対象2(系統 As Integer) As Boolean
 
-        For Each k As 円形ハンドルポイント管理_0 In 円形ハンドルポイント_arr
+        For Each k As 円形ハンドルポイントclass In 円形ハンドルポイント_arr
             If k.系統 = 系統 And k.IsShow2 Then
                 Return True
             End If
@@ -62,7 +62,7 @@ Public Class 円形ハンドルポイント管理
     ''' Needs a visible handle and a non-empty 中点格納. Midpoints are recomputed from the ring points
     ''' and written into the second half of the block before any curve is drawn.
     ''' </summary>
-    Public Shared Sub 円形ハンドル描画(ByRef k3 As 円形ハンドルポイント管理_0)
+    Public Shared Sub 円形ハンドル描画(ByRef k3 As 円形ハンドルポイントclass)
         If k3.IsShow1 = False Then Return
 
         If 中点格納.Count < 1 Then Return
@@ -221,7 +221,7 @@ Public Class 円形ハンドルポイント管理
             配置cの中心からの距離 = 配置cの中心からの距離 * 1.1
             If CountAvailable < 1 Then Exit Do
 
-            Dim 円形ハンドル = New 円形ハンドルポイント管理_0()
+            Dim 円形ハンドル = New 円形ハンドルポイントclass()
             円形ハンドル.系統 = 系統
             If 円形ハンドル.分割数 < ハンドル分割数min Then 円形ハンドル.分割数 = ハンドル分割数min
             If 円形ハンドル.分割数 > ハンドル分割数max Then 円形ハンドル.分割数 = ハンドル分割数max
@@ -244,7 +244,7 @@ Public Class 円形ハンドルポイント管理
     End Sub
 
     Public Shared Sub 円形ハンドル追加2()
-        For Each k As 円形ハンドルポイント管理_0 In 円形ハンドルポイント_arr
+        For Each k As 円形ハンドルポイントclass In 円形ハンドルポイント_arr
             k.移動前座標.Clear()
             If k.分割数 < ハンドル分割数min Then k.分割数 = ハンドル分割数min
             If k.分割数 > ハンドル分割数max Then k.分割数 = ハンドル分割数max
