@@ -266,9 +266,8 @@ Public Class GrobalProperties
     ''' </summary>
     Public Shared Function get色名16進数(br As System.Windows.Media.SolidColorBrush) As String
         ' The alpha value is dropped; only RGB is written.
-        Dim c1 = System.Windows.Media.Color.FromArgb(br.Color.A, br.Color.R, br.Color.G, br.Color.B)
-        Dim cs As String = String.Format("#{0:X2}{1:X2}{2:X2}", c1.R, c1.G, c1.B)
-        Return cs
+        Dim c1 = br.Color
+        Return String.Format("#{0:X2}{1:X2}{2:X2}", c1.R, c1.G, c1.B)
     End Function
 
 End Class

@@ -194,7 +194,7 @@ Friend Class ListBoxItem_User2
 
         End Try
 
-        im.Source = CType(bi, ImageSource)
+        im.Source = bi
 
         create_image1 = im
 

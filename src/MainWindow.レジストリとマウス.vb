@@ -479,11 +479,8 @@ SVG出力_色補助線_PASS:
     End Function
 
     Public Function get3D中点(p1 As System.Windows.Media.Media3D.Point3D, p2 As System.Windows.Media.Media3D.Point3D) As System.Windows.Media.Media3D.Point3D
-        Dim rtn3D = New System.Windows.Media.Media3D.Vector3D((p1.X + p2.X) / 2, (p1.Y + p2.Y) / 2, (p1.Z + p2.Z) / 2)
         ' Component-wise average. For example, (0,0,0) and (2,4,6) give (1,2,3).
-        Dim rtn = New System.Windows.Media.Media3D.Point3D With {.X = (p1.X + p2.X) / 2, .Y = (p1.Y + p2.Y) / 2, .Z = (p1.Z + p2.Z) / 2}
-
-        Return rtn
+        Return New System.Windows.Media.Media3D.Point3D((p1.X + p2.X) / 2, (p1.Y + p2.Y) / 2, (p1.Z + p2.Z) / 2)
     End Function
 
     Private Sub 軸描画()

@@ -307,7 +307,6 @@ Partial Public Class MainWindow
         If mouse中ボタン_isDrag = True AndAlso プログラム動作モード = Enumプログラム動作モード._Default Then
             IsSpaceKeyPushed = False
             mouse中ボタン_isDrag = False
-            Dim 単位移動量 As Integer
             Dim 単位移動量x As Integer
             Dim 単位移動量y As Integer
             ' A middle click that moves under 2 px on both axes re-centres the view. pan2D is the

@@ -90,7 +90,7 @@ Public Class myAdorner
     End Sub
     Public Sub ハンドルポイント表示(ByRef _uiElem As FrameworkElement)
 
-        Dim uiElem As FrameworkElement = CType(_uiElem, FrameworkElement)
+        Dim uiElem As FrameworkElement = _uiElem
         Dim canvas As System.Windows.Controls.Canvas = uiElem.Parent
         Dim rect As System.Windows.Rect = New System.Windows.Rect(uiElem.DesiredSize)
         Dim top As Integer

@@ -17,11 +17,7 @@ Public Class _2lines
     ''' True only when both strings are empty, which is the state init sets.
     ''' </summary>
     Public Function IsEnd() As Boolean
-        Dim b As Boolean = False
-        If s1 = "" And s2 = "" Then
-            b = True
-        End If
-        Return b
+        Return s1 = "" And s2 = ""
     End Function
 End Class
 

@@ -26,7 +26,7 @@ Public Class 組み合わせテストClass
         探索結果＿四角形str.Clear()
         Dim 探索対象geo As New List(Of 線2D_class),
             c, d, e, f, n0 As Integer,
-            a0, a1 As 線2D_class,
+            a0 As 線2D_class,
             t0 As System.Diagnostics.Stopwatch
         Dim b0, b1 As Integer()
 
@@ -218,7 +218,7 @@ skip:
         Next
     End Sub
     Public Shared Sub 三角形重複整理a()
-        Dim j, k, i, index, index2 As Integer, coe As Single, b0, b1 As Integer()
+        Dim j, k, i, index As Integer, coe As Single, b0, b1 As Integer()
         Dim plane0, plane1 As Tuple(Of System.Windows.Media.Media3D.Point3D, System.Windows.Media.Media3D.Point3D, System.Windows.Media.Media3D.Point3D)
         Dim flag0 As Boolean
         Dim tpx As Tuple(Of Integer, Integer) = Nothing, s1 As String
